@@ -67,9 +67,10 @@ Partial Public Class RecuperarImagem
             bmp.StreamSource = ms
             bmp.EndInit()
 
-            ' Width and Height are in device-independent units, not pixels. Either side under its
-            ' limit keeps the natural size: 800 x 300 is not stretched because 300 < 340.
-            If bmp.Width < 390 Or bmp.Height < 340 Then
+            ' Width and Height are in device-independent units, not pixels. Both sides must be under
+            ' the limits to keep the natural size: 800 x 300 is scaled uniformly because 800 is not
+            ' under 390.
+            If bmp.Width < 390 And bmp.Height < 340 Then
                 imgDados.Stretch = Media.Stretch.None
                 imgDados.VerticalAlignment = VerticalAlignment.Center
                 imgDados.HorizontalAlignment = HorizontalAlignment.Center
