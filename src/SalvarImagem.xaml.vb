@@ -82,12 +82,16 @@ Partial Public Class SalvarImagem
             cmd.Parameters.Add("@ImagemNome", SqlDbType.Text).Value = NomeArquivo(txtArquivo.Text.Trim())
             ' The binary size is set to the file length so the parameter carries the whole array.
             cmd.Parameters.Add("@Imagem", SqlDbType.Binary, CInt(fsImagem.Length)).Value = Dados
+            inSimagem.Close()
 
             con.Open()
-            cmd.ExecuteNonQuery()
+            Try
+                cmd.ExecuteNonQuery()
+            Finally
+                con.Close()
+            End Try
 
             lblmsg.Content = " O arquivo   " + NomeArquivo(txtArquivo.Text.Trim()) + "  foi armazenado com sucesso...."
-            con.Close()
 
         Catch ex As Exception
             lblmsg.Content = ex.Message
