@@ -55,9 +55,7 @@ Partial Public Class SalvarImagem
         ' This returns the text after the last backslash, so "C:\fotos\a.png" gives "a.png". With
         ' no backslash, LastIndexOf gives -1 and the whole string is returned.
         Dim I As Integer = Pth.LastIndexOf("\")
-        Dim Nome As String
-        Nome = Pth.Substring(I + 1)
-        Return Nome
+        Return Pth.Substring(I + 1)
     End Function
 
     Private Sub btnSalvar_Click(ByVal sender As System.Object, ByVal e As System.Windows.RoutedEventArgs)
